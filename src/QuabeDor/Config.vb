@@ -9,7 +9,7 @@ Public Class Config
 
     Public Shared ReadOnly Property ApiEncryptKey As String = "YOUR_API_ENCRYPT_KEY"
 
-    Public Shared Event OnLaunageChanged(ByVal lang As String)
+    Public Shared Event OnLanguageChanged(ByVal lang As String)
 
     ''' <summary>
     ''' 最小窗体大小
@@ -115,10 +115,13 @@ Public Class Config
     ''' <summary>
     ''' 获取应用语言
     ''' </summary>
-    Public Shared ReadOnly Property AppLanguage As String
+    Public Shared Property AppLanguage As String
         Get
             Return GetAppConf("Language")
         End Get
+        Set(ByVal value As String)
+            SetAppConf("Language", value)
+        End Set
     End Property
 
     ''' <summary>
@@ -156,7 +159,7 @@ Public Class Config
 
         ' The event fires even when WriteINI reports failure. An empty language raises nothing.
         If key = "Language" AndAlso Not String.IsNullOrEmpty(value) Then
-            RaiseEvent OnLaunageChanged(value)
+            RaiseEvent OnLanguageChanged(value)
         End If
 
         If r = 0 Then

@@ -82,7 +82,7 @@ Public Class frmMain
 
         Try
             Zenvitor.CommUtilities.CommInfo.Init(GetCommWindowInfo(), GetCommAppInfo(), GetCommUrlInfo())
-            AddHandler Config.OnLaunageChanged, Sub(lang As String)
+            AddHandler Config.OnLanguageChanged, Sub(lang As String)
                                                     Zenvitor.CommUtilities.Lang.CurrentLanguageName = lang
 
                                                     ' The language should be loaded before the AppInfo
