@@ -109,7 +109,7 @@ Public Class frmMain
                                                                      Case enumConvertType.ToPDF
                                                                          Config.ConvertFormatToPdf = cmbOutputFormat.SelectedIndex
                                                                      Case enumConvertType.MergePDF
-                                                                         Config.ConvertFormatFromPdf = cmbOutputFormat.SelectedIndex
+                                                                         Config.ConvertFormatMergePdf = cmbOutputFormat.SelectedIndex
                                                                  End Select
                                                              End Sub
             AddHandler btnConvert.Click, Sub() StartConvert()
