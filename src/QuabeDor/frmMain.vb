@@ -20,11 +20,11 @@ Public Class frmMain
 
     Private Shared Sub InitializeCefSettings()
         Try
-            If Not Cef.IsInitialized Then
+            If Not CefSharp.Cef.IsInitialized Then
                 Dim settings = New CefSharp.CefSettings()
                 settings.CefCommandLineArgs.Add("enable-media-stream", "1")
                 settings.CefCommandLineArgs.Add("allow-file-access-from-files", "1")
-                Cef.EnableHighDPISupport()
+                CefSharp.Cef.EnableHighDPISupport()
                 CefSharp.Cef.Initialize(settings)
             End If
         Catch ex As Exception
