@@ -65,13 +65,6 @@ Public Class ConverterTests
         Return message
     End Function
 
-    Private Shared Function PdfText(file As String) As String
-        Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim text = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        Return text
-    End Function
-
     <Fact>
     Public Sub StartShowsTheTabsTheFormatsTheFolderAndNoJobs()
         Assert.Equal({"Convert from PDF", "Convert to PDF", "Merge PDF"},
@@ -211,9 +204,9 @@ Public Class ConverterTests
         DropOnPanel(Ui.Sample("word.docx"), Ui.Sample("slides.pptx"), Ui.Sample("sheet.xlsx"))
         Convert()
         Assert.All(Rows(), Sub(row) Assert.Equal(enumConvertedStatus.Success, row.Status))
-        Assert.Contains("Page 1 of sample", PdfText(Path.Combine(Output, "word.pdf")))
-        Assert.Contains("Second file page 1", PdfText(Path.Combine(Output, "slides.pdf")))
-        Assert.Contains("alpha", PdfText(Path.Combine(Output, "sheet.pdf")))
+        Assert.Contains("Page 1 of sample", Ui.PdfText(Path.Combine(Output, "word.pdf")))
+        Assert.Contains("Second file page 1", Ui.PdfText(Path.Combine(Output, "slides.pdf")))
+        Assert.Contains("alpha", Ui.PdfText(Path.Combine(Output, "sheet.pdf")))
     End Sub
 
     <Fact>
@@ -223,7 +216,7 @@ Public Class ConverterTests
         Dim shown = Names()
         Assert.Contains(String.Format(Lang.Get("MergeFinishedTips", False, False), 2), Convert())
 
-        Dim merged = PdfText(Path.Combine(Output, Path.GetFileNameWithoutExtension(shown(0)) & "-merged.pdf"))
+        Dim merged = Ui.PdfText(Path.Combine(Output, Path.GetFileNameWithoutExtension(shown(0)) & "-merged.pdf"))
         Dim first = merged.IndexOf(If(shown(0) = "second.pdf", "Second file page 1", "Page 1 of sample"))
         Assert.InRange(first, 0, merged.IndexOf(If(shown(0) = "second.pdf", "Page 1 of sample", "Second file page 1")))
         Assert.All(Rows(), Sub(row) Assert.Equal(enumConvertedStatus.Success, row.Status))
@@ -246,8 +239,7 @@ Public Class ConverterTests
         DropOnPanel(Ui.Sample("second.pdf"), Ui.Sample("sample.pdf"))
         Convert()
         Dim merged = Directory.GetFiles(Output, "*-merged.pdf").Single()
-        Dim pages = Process.Start(New ProcessStartInfo("qpdf", "--show-npages """ & merged & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Assert.Equal("5", pages.StandardOutput.ReadToEnd().Trim())
+        Assert.Equal("5", Ui.Run("qpdf", "--show-npages", merged).Trim())
     End Sub
 
     <Fact>

@@ -34,6 +34,8 @@ Friend Module Ui
         Dim ui = m_ui
         Dim thread As New Thread(Sub()
                                      ui.CreateControl()
+                                     ' Without a handler Mono answers an exception on this thread with Application.Exit.
+                                     AddHandler Application.ThreadException, Sub(sender, e) Return
                                      ready.Set()
                                      Application.Run()
                                  End Sub)
@@ -182,6 +184,22 @@ Friend Module Ui
                  dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
              End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Runs a tool and gives back what it printed.
+    ''' </summary>
+    Friend Function Run(tool As String, ParamArray args As String()) As String
+        Using p = Process.Start(New ProcessStartInfo(tool, String.Join(" ", args.Select(Function(a) """" & a & """"))) With {
+                                    .UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim text = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return text
+        End Using
+    End Function
+
+    Friend Function PdfText(file As String) As String
+        Return Run("pdftotext", file, "-")
+    End Function
 
     Friend Function Sample(name As String) As String
         Return Path.Combine(Data, name)
