@@ -120,16 +120,7 @@ Public Class BrowserTests
         Assert.Equal(FormBorderStyle.None, Ui.Get(Function() f.FormBorderStyle))
         Assert.Equal("response-move-window", Send("move-window")().Value(Of String)("action"))
 
-        ' Closing the window ends the process; a handler that throws stops it before that.
-        Dim closing = False
-        Dim stopper As ComponentModel.CancelEventHandler = Sub(sender, e)
-                                                              closing = True
-                                                              Throw New OperationCanceledException()
-                                                          End Sub
-        AddHandler f.Closing, stopper
-        Send("close-window")()
-        RemoveHandler f.Closing, stopper
-        Assert.True(closing)
+        Assert.True(Ui.Closes(f, Sub() Send("close-window")()))
     End Sub
 
     <Fact>

@@ -282,17 +282,7 @@ Public Class ConverterTests
             Ui.Await(done)
         Next
 
-        ' Closing the window ends the process; a handler that throws stops it before that.
-        Dim closing = False
-        Dim stopper As ComponentModel.CancelEventHandler = Sub(sender, e)
-                                                              closing = True
-                                                              Throw New OperationCanceledException()
-                                                          End Sub
-        AddHandler f.Closing, stopper
-        done = Ui.Post(Sub() f.ExitToolStripMenuItem.PerformClick())
-        Ui.Await(done)
-        RemoveHandler f.Closing, stopper
-        Assert.True(closing)
+        Assert.True(Ui.Closes(f, Sub() Ui.Await(Ui.Post(Sub() f.ExitToolStripMenuItem.PerformClick()))))
     End Sub
 
     <Fact>

@@ -96,6 +96,25 @@ Friend Module Ui
         If Not done.Wait(TimeSpan.FromMinutes(3)) Then Throw New TimeoutException()
     End Sub
 
+    ''' <summary>
+    ''' Runs an action that closes the window, whose closing ends the process: a Closing handler
+    ''' that throws stops it before that. True when the window began to close.
+    ''' </summary>
+    Friend Function Closes(window As Form, action As Action) As Boolean
+        Dim closing = False
+        Dim stopper As ComponentModel.CancelEventHandler = Sub(sender, e)
+                                                              closing = True
+                                                              Throw New OperationCanceledException()
+                                                          End Sub
+        AddHandler window.Closing, stopper
+        Try
+            action()
+        Finally
+            RemoveHandler window.Closing, stopper
+        End Try
+        Return closing
+    End Function
+
     Friend Sub WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 180)
         Dim until = Now.AddSeconds(seconds)
         Do Until condition()
