@@ -92,11 +92,12 @@ Public Class BrowserTests
         Dim configs = Path.Combine(Ui.Work, "started")
         Dim ini = Path.Combine(configs, "PDFConverter", "config.ini")
         Utils.INI.WriteINI("Main", "MainWindowSize", "1000x700", ini)
+        Dim caption = Ui.Get(Function() f.Text)
         Ui.Do(Sub() f.Text = "in this process")
         Dim start As New ProcessStartInfo("mono", """" & Path.Combine(Ui.Data, "..", "App.exe") & """ QuabeDor") With {.UseShellExecute = False}
         start.EnvironmentVariables("XDG_CONFIG_HOME") = configs
         Using app = Process.Start(start)
-            Dim window = Ui.Run("xdotool", "search", "--sync", "--onlyvisible", "--name", "^Zenvitor PDF Converter$").Trim()
+            Dim window = Ui.Run("xdotool", "search", "--sync", "--onlyvisible", "--name", "^" & caption & "$").Trim()
             Ui.WaitFor(Function() Ui.Run("xdotool", "getwindowgeometry", window).Contains("1000x700"), 30)
             Ui.Run("xdotool", "windowsize", window, "1100", "750")
             Ui.WaitFor(Function() Ui.Run("xdotool", "getwindowgeometry", window).Contains("1100x750"), 30)

@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' The product's name and addresses, and the app, window and address info the program hands in.
+
 Imports System.Globalization
 
 Namespace Zenvitor.CommUtilities

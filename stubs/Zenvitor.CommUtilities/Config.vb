@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' Where the app's INI file and logs are kept (~/.config/<product>/) and the spacing of its windows.
+
 Imports System.IO
 
 Namespace Zenvitor.CommUtilities

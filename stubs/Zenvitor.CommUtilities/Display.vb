@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' The program's fonts and DPI scaling, done for real with System.Drawing.
+
 Namespace Zenvitor.CommUtilities
 ''' <summary>
 ''' The program's fonts, named by their size in pixels at 96 DPI (Font12 is 9 points); they are made

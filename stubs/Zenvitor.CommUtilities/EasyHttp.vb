@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' A real HTTP download into a file, with System.Net.WebClient.
+
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Net

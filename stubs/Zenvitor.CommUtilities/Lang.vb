@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' The interface texts, in English only.
+
 Namespace Zenvitor.CommUtilities
 ''' <summary>
 ''' The interface texts. This build has one language, English: every key the program uses has its

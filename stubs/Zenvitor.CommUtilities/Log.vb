@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' A real log: lines appended to a text file.
+
 Imports System.IO
 
 Namespace Zenvitor.CommUtilities

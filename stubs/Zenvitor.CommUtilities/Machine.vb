@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' This machine's id, and the window-dragging calls that Windows gives and X11 does not (they do nothing).
+
 Namespace Zenvitor.CommUtilities
 Public Class HardwareInfo
     ''' <summary>An id for this machine: MD5 of its name, OS and processor count.</summary>

@@ -1,3 +1,7 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' Plain stand-ins for the maker's update, feedback, sign-in and licence services: no server is asked,
+' every licence check is refused, and each shows a plain dialog where the program asks for one.
+
 Imports System.IO
 
 Namespace Zenvitor.CommUtilities

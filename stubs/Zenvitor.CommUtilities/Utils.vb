@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's common library, Zenvitor.CommUtilities, which no registry serves.
+' Helpers done for real: files and folders, opening a file with xdg-open, hashes, JSON (Newtonsoft.Json), INI files.
+
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Newtonsoft.Json

@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's PDF library, ZenvitorPDFUtils, which no registry serves.
+' The library's states, file kinds and its one setting, AppActivated.
+
 Namespace ZenvitorPDFUtils
 
 ''' <summary>

@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's PDF library, ZenvitorPDFUtils, which no registry serves.
+' A task's arguments, read from its JSON, and the action names.
+
 ' The task that start-task sends (a Newtonsoft JObject, or the same as a JSON string):
 '
 '   {

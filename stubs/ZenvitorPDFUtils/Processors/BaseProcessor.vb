@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's PDF library, ZenvitorPDFUtils, which no registry serves.
+' The processors' shared work, done for real by qpdf, poppler-utils, img2pdf, tesseract and LibreOffice.
+
 Imports System.Diagnostics
 Imports System.Globalization
 Imports System.IO

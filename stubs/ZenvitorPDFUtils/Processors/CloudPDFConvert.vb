@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's PDF library, ZenvitorPDFUtils, which no registry serves.
+' A plain stand-in for the maker's cloud conversion service.
+
 Namespace ZenvitorPDFUtils.Processors
 
 ''' <summary>

@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's PDF library, ZenvitorPDFUtils, which no registry serves.
+' A file's kind, and a PDF's page count and password, read for real with qpdf; results and progress.
+
 Imports System.IO
 
 Namespace ZenvitorPDFUtils.Processors

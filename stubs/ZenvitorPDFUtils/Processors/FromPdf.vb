@@ -1,3 +1,7 @@
+' Part of the replacement for the maker's PDF library, ZenvitorPDFUtils, which no registry serves.
+' Conversions from PDF, done for real: to Office files by LibreOffice, to text, HTML and images by
+' poppler-utils, OCR by tesseract, a PDF's images by pdfimages.
+
 Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions

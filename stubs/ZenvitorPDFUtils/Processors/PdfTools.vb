@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's PDF library, ZenvitorPDFUtils, which no registry serves.
+' Merge, split, rotate, compress, protect, unlock, stamp and edit PDFs, done for real by qpdf.
+
 Imports System.IO
 Imports Newtonsoft.Json.Linq
 

@@ -1,3 +1,6 @@
+' Part of the replacement for the maker's PDF library, ZenvitorPDFUtils, which no registry serves.
+' Conversions to PDF, done for real: images by img2pdf, Word, PowerPoint and Excel files by LibreOffice.
+
 Imports System.IO
 
 Namespace ZenvitorPDFUtils.Processors
