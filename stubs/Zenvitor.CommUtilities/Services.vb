@@ -75,13 +75,13 @@ End Namespace
 Namespace Zenvitor.CommUtilities.Passport
 ''' <summary>
 ''' Stand-in for the maker's sign-in service (accounts, paid licences, messages), which is not
-''' rebuilt. Nobody is signed in and there is no paid licence: IsExpired is True. Its setter is for
-''' a test's own call; nothing in the program sets it. The Display calls show a plain dialog.
+''' rebuilt. Nobody is signed in and there is no paid licence: IsExpired is always True. The Display
+''' calls show a plain dialog.
 ''' </summary>
 Public Class Passport
     Public Shared ReadOnly Property Instance As New Passport
 
-    Public Property IsExpired As Boolean = True
+    Public ReadOnly Property IsExpired As Boolean = True
 
     Public ReadOnly Property UserEmail As String = ""
 
