@@ -26,6 +26,8 @@ Friend Module Ui
         File.WriteAllText(opener, "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & OpenLog & """" & vbLf)
         Process.Start("chmod", "+x " & opener).WaitForExit()
         Environment.SetEnvironmentVariable("PATH", Path.GetDirectoryName(opener) & ":" & Environment.GetEnvironmentVariable("PATH"))
+        ' Mono's file dialog starts on the Desktop when it has no last folder, and refuses every choice while that folder is missing.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         File.Delete(Zenvitor.CommUtilities.Config.AppConfigFile)
         PDFConverter.Config.ConvertOutputFolder = Path.Combine(Work, "out")
 
