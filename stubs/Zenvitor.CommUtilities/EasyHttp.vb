@@ -19,17 +19,29 @@ Public Class EasyHttp
         Try
             Utils.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(outputFile)))
             m_client = New WebClient()
-            If progress IsNot Nothing Then AddHandler m_client.DownloadProgressChanged, progress
+            ' WebClient raises both events on pool threads, in any order: the gate keeps a progress
+            ' handler from running with, or after, the completed one.
+            Dim gate As New Object()
+            Dim done As Boolean = False
+            If progress IsNot Nothing Then AddHandler m_client.DownloadProgressChanged,
+                Sub(sender, e)
+                    SyncLock gate
+                        If Not done Then progress(sender, e)
+                    End SyncLock
+                End Sub
             AddHandler m_client.DownloadFileCompleted,
                 Sub(sender, e)
-                    If e.Error IsNot Nothing OrElse e.Cancelled Then
-                        Try
-                            File.Delete(outputFile)
-                        Catch ex As Exception
-                        End Try
-                        If e.Error Is Nothing Then e = New AsyncCompletedEventArgs(New OperationCanceledException("The download was cancelled."), True, e.UserState)
-                    End If
-                    completed?.Invoke(sender, e)
+                    SyncLock gate
+                        done = True
+                        If e.Error IsNot Nothing OrElse e.Cancelled Then
+                            Try
+                                File.Delete(outputFile)
+                            Catch ex As Exception
+                            End Try
+                            If e.Error Is Nothing Then e = New AsyncCompletedEventArgs(New OperationCanceledException("The download was cancelled."), True, e.UserState)
+                        End If
+                        completed?.Invoke(sender, e)
+                    End SyncLock
                 End Sub
             m_client.DownloadFileAsync(New Uri(url), outputFile)
         Catch ex As Exception
