@@ -146,7 +146,9 @@ Public Class ConverterTests
     <Fact>
     Public Sub EachTabHasItsFormatsAndKeepsItsChoice()
         Ui.Do(Sub() f.cmbOutputFormat.SelectedIndex = 3)
-        SwitchTo(1)
+        ' Ctrl+Tab, the keyboard's way to the next tab.
+        Ui.Do(Sub() Ui.Raise(f.tabControl, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.Tab)))
+        Assert.Equal(1, Ui.Get(Function() f.tabControl.SelectedIndex))
         Assert.Equal({"PDF Document (*.pdf)"}, Ui.Get(Function() f.cmbOutputFormat.Items.Cast(Of String)().ToArray()))
         SwitchTo(2)
         Ui.Do(Sub() f.cmbOutputFormat.SelectedIndex = 0)
@@ -257,6 +259,24 @@ Public Class ConverterTests
         Assert.Contains(Rows(), Function(r) r.Status = enumConvertedStatus.Failed)
         Assert.Equal(enumConvertedStatus.None, Rows().Last().Status)
         Assert.False(File.Exists(Path.Combine(Output, "picture.docx")))
+    End Sub
+
+    <Fact>
+    Public Sub TheProcessingWindowTakesTheJobsProgressAndClosesWhenTheJobEnds()
+        ' The job runs on a thread of its own: the bar must still change on the window's.
+        Dim offThread = False
+        Dim processing As frmProcessing = Nothing
+        Ui.Await(Ui.Post(Sub()
+                             processing = New frmProcessing()
+                             AddHandler processing.progressBar.Invalidated, Sub() offThread = offThread OrElse processing.InvokeRequired
+                             processing.SetProcessCallback(Sub(sender, e)
+                                                               sender.SetProgressBarRange(0, 2)
+                                                               sender.Progress = 1
+                                                           End Sub)
+                             processing.ShowDialog()
+                         End Sub))
+        Assert.False(offThread)
+        Assert.Equal(1, Ui.Get(Function() processing.Progress))
     End Sub
 
     <Fact>

@@ -46,12 +46,16 @@ Public Class frmMain
             AddHandler ClearTaskToolStripMenuItem.Click, Sub()
                                                              ' The explicit call makes sure the count reads zero
                                                              ' and the drag tip returns after the clear.
+                                                             Dim items = GetConvertItems()
                                                              GetCurrentPanelContainer().Controls.Clear()
+                                                             items.ForEach(Sub(item) item.Dispose())
                                                              UpdateItemsCount()
                                                          End Sub
             AddHandler AddFilesPopupMenuItem.Click, AddressOf OpenFiles
             AddHandler ClearTaskPopupMenuItem.Click, Sub()
+                                                         Dim items = GetConvertItems()
                                                          GetCurrentPanelContainer().Controls.Clear()
+                                                         items.ForEach(Sub(item) item.Dispose())
                                                          UpdateItemsCount()
                                                      End Sub
             AddHandler AboutToolStripMenuItem.Click, Sub()
@@ -129,8 +133,8 @@ Public Class frmMain
 
             AddHandler btnAccount.Click, Sub() Passport.Passport.Instance.DisplayPassportAccount()
             AddHandler btnMessage.Click, Sub() Passport.Passport.Instance.DisplayPassportMessage()
-            ' m_convert_type is refreshed on Click, not on SelectedIndexChanged.
-            AddHandler tabControl.Click, Sub() SwitchConvertType()
+            ' m_convert_type is refreshed whenever the tab changes, by mouse or keyboard.
+            AddHandler tabControl.SelectedIndexChanged, Sub() SwitchConvertType()
 
             ' The language override is applied before the menu is built, so the right entry is
             ' checked.
@@ -237,6 +241,7 @@ Public Class frmMain
             frm_processing = New frmProcessing()
             frm_processing.SetProcessCallback(callback)
             frm_processing.ShowDialog()
+            frm_processing.Dispose()
         Catch ex As Exception
             Logger.Log.e(ex)
         End Try

@@ -22,9 +22,9 @@ Public Class frmProcessing
             Return progressBar.Value
         End Get
         Set(ByVal value As Integer)
-            ' Runs on the calling thread, and the value must lie between the bar's Minimum and
-            ' Maximum.
-            progressBar.Value = value
+            ' Marshals the update onto the UI thread so the job thread can set it; the value must lie
+            ' between the bar's Minimum and Maximum.
+            Me.Invoke(Sub() progressBar.Value = value)
         End Set
     End Property
 
@@ -99,7 +99,7 @@ Public Class frmProcessing
         m_processCallback.Invoke(Me, EventArgs.Empty)
         ' Set before closing so OnClosing does not abort a job that has already finished.
         m_delegate_completed = True
-        Me.Close()
+        Me.Invoke(Sub() Me.Close())
     End Sub
 
     Public Sub Hidden()
