@@ -16,17 +16,16 @@ Public Class BrowserTests
     End Function
 
     ''' <summary>
-    ''' Sends a request without waiting, so that a test can answer the dialog it opens; the function
-    ''' returned waits for the reply.
+    ''' Sends a request from a thread of its own, as the browser does, without waiting, so that a test
+    ''' can answer the dialog it opens; the function returned waits for the reply.
     ''' </summary>
     Private Function Send(action As String, Optional data As Object = Nothing) As Func(Of JObject)
         Dim app = CType(Browser().JsObjects("AppObject"), QuabeDor.CEF.AppObject)
         Dim request = JsonConvert.SerializeObject(New With {action, .data = If(data, New Object())})
-        Dim reply As String = Nothing
-        Dim done = Ui.Post(Sub() reply = app.Request(request))
+        Dim reply = Threading.Tasks.Task.Run(Function() app.Request(request))
         Return Function()
-                   Ui.Await(done)
-                   Return JObject.Parse(reply)
+                   If Not reply.Wait(TimeSpan.FromMinutes(3)) Then Throw New TimeoutException()
+                   Return JObject.Parse(reply.Result)
                End Function
     End Function
 
@@ -110,18 +109,25 @@ Public Class BrowserTests
 
     <Fact>
     Public Sub TheWindowRequestsChangeTheWindow()
-        ' The reply gives the state that the window reports; a window manager carries the state out.
-        For Each action In {"maximize-window", "minimize-window", "normalize-window"}
-            Dim reply = Ask(action)
-            Assert.Equal(Ui.Get(Function() f.WindowState.ToString()), reply.Value(Of String)("value"))
-        Next
-        Ask("border-window", New With {.border = 1})
-        Assert.Equal(FormBorderStyle.Sizable, Ui.Get(Function() f.FormBorderStyle))
-        Ask("border-window", New With {.border = 0})
-        Assert.Equal(FormBorderStyle.None, Ui.Get(Function() f.FormBorderStyle))
         Assert.Equal("response-move-window", Send("move-window")().Value(Of String)("action"))
 
-        Assert.True(Ui.Closes(f, Sub() Send("close-window")()))
+        ' The window must be changed on its own thread: Mono then refuses a change from the browser's.
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            ' The reply gives the state that the window reports; a window manager carries the state out.
+            For Each action In {"maximize-window", "minimize-window", "normalize-window"}
+                Dim reply = Ask(action)
+                Assert.Equal(Ui.Get(Function() f.WindowState.ToString()), reply.Value(Of String)("value"))
+            Next
+            Ask("border-window", New With {.border = 1})
+            Assert.Equal(FormBorderStyle.Sizable, Ui.Get(Function() f.FormBorderStyle))
+            Ask("border-window", New With {.border = 0})
+            Assert.Equal(FormBorderStyle.None, Ui.Get(Function() f.FormBorderStyle))
+
+            Assert.True(Ui.Closes(f, Sub() Send("close-window")()))
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
     End Sub
 
     <Fact>
@@ -241,11 +247,14 @@ Public Class BrowserTests
         extra("secret")
         Ui.WaitFor(Function() extra("").HasValues AndAlso Not extra("").Value(Of Boolean)("password_protected"), 30)
 
+        ' The same file dropped before and after it is chosen: the id's time window still finds the chosen one.
+        Ui.Await(Ui.Post(Sub() Ui.Raise(Browser(), "OnDragDrop", Ui.FileDrop(Ui.Sample("second.pdf")))))
         Dim chosen As List(Of String) = Nothing
         Dim done = Ui.Post(Sub() chosen = Browser().DialogHandler.OnFileDialog(New List(Of String) From {".pdf"}, True))
         Ui.ChooseFiles(Ui.Sample("second.pdf"))
         Ui.Await(done)
         Assert.Equal({Ui.Sample("second.pdf")}, chosen)
+        Ui.Await(Ui.Post(Sub() Ui.Raise(Browser(), "OnDragDrop", Ui.FileDrop(Ui.Sample("second.pdf")))))
         Dim file = Ask("get-file-info", New With {.file_id = FileId(Ui.Sample("second.pdf"))})("file")
         Assert.Equal("Dialog", file.Value(Of String)("added_by_desc"))
 
@@ -265,7 +274,8 @@ Public Class BrowserTests
 
         Dim home = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
         Dim folder = Send("browser-folder", New With {.folder = home, .description = "Choose"})
-        Ui.Do(Sub() Ui.Dialog("DialogForm").AcceptButton.PerformClick())
+        Dim dialog = Ui.Dialog("DialogForm")
+        Ui.Do(Sub() dialog.AcceptButton.PerformClick())
         Assert.Equal(home, folder()("data").Value(Of String)("value"))
         folder = Send("browser-folder", New With {.folder = home})
         Ui.Dismiss("DialogForm")

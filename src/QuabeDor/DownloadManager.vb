@@ -61,7 +61,7 @@ Public Class DownloadManager
             Dim filename = Utils.GetJsonValueFromKey(m_task_obj, "filename", "")
             Dim outputFolder As String = Config.OutputFolder
             Dim output As String = IO.Path.Combine(outputFolder, filename)
-            ' With an empty url or filename nothing downloads, and the status stays RUNNING at 0.
+            ' With an empty url or filename nothing downloads, and the status is FAILURE.
             If Not String.IsNullOrEmpty(url) AndAlso Not String.IsNullOrEmpty(filename) Then
                 ' Names such as "..\x.pdf", or a rooted name (which Path.Combine returns as is),
                 ' resolve outside the folder and are reported as FAILURE.
@@ -82,6 +82,8 @@ Public Class DownloadManager
                                  End If
                              End Sub, _
                 False, output)
+            Else
+                UpdateStatus(EnumState.FAILURE, 100)
             End If
         Catch ex As Exception
             Logger.Log.e(ex)

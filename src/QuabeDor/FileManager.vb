@@ -214,14 +214,14 @@ Public Class FileManager
                     If lst.Count = 1 Then
                         info = lst(0)
                     Else
-                        ' The loop does not stop early, so the last matching Dialog entry wins,
-                        ' and any DragDrop entry sets the result to the first item.
+                        ' The loop does not stop early, so the last matching Dialog entry wins;
+                        ' a DragDrop entry gives the first item only while nothing has matched.
                         For Each file In lst
                             If file.AddedBy = enumAddedBy.Dialog Then
                                 If file.AddedAt >= minDate AndAlso file.AddedAt <= maxDate Then
                                     info = file
                                 End If
-                            Else
+                            ElseIf info Is Nothing Then
                                 info = lst(0)
                             End If
                         Next

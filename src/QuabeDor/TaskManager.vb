@@ -27,7 +27,7 @@ Public Class TaskManager
 
     Private m_task_obj As Object = Nothing
     ''' <summary>
-    ''' Holds the keys task_id, state, state_desc and progress; Query returns this same dictionary.
+    ''' Holds the keys task_id, state, state_desc and progress; Query returns a copy of it.
     ''' </summary>
     Private m_status As New Dictionary(Of String, Object)
     Private m_input_files As List(Of FileMetaInfo) = Nothing
@@ -53,11 +53,13 @@ Public Class TaskManager
         End If
     End Sub
     Private Sub UpdateDict(key As String, val As Object)
-        If m_status.ContainsKey(key) Then
-            m_status(key) = val
-        Else
-            m_status.Add(key, val)
-        End If
+        SyncLock m_status
+            If m_status.ContainsKey(key) Then
+                m_status(key) = val
+            Else
+                m_status.Add(key, val)
+            End If
+        End SyncLock
     End Sub
     Private Sub UpdateStatus(state As EnumState, Optional progress As Integer = 0)
         UpdateDict("state", state)
@@ -83,19 +85,18 @@ Public Class TaskManager
     Private Function CheckInputFiles(ByVal Inputs As FileMetaInfo()) As List(Of FileMetaInfo)
         UpdateStatus(EnumState.CheckingFiles, 0)
         Dim files As New List(Of FileMetaInfo)
-        Try
-            For Each file In Inputs
+        For Each file In Inputs
+            Try
                 ' Files whose type is reported as 0 skip the state check and are added unchanged.
                 If FileInfo.GetFileType(file.FileName) <> 0 Then
                     file.State = FileInfo.CheckFileState(file.FileName, file.Password, file.Exception)
                 End If
-                files.Add(file)
-            Next
-        Catch ex As Exception
-            Logger.Log.e(ex)
-        End Try
-        ' If an exception stops the loop, the list holds only the files before the failing one, so
-        ' later files are never checked or counted.
+            Catch ex As Exception
+                Logger.Log.e(ex)
+            End Try
+            ' A file whose check throws is still listed, with the State it had before.
+            files.Add(file)
+        Next
         Return files
     End Function
 
@@ -300,9 +301,10 @@ EXT:
             ' result keeps its default State.
             UpdateStatus(result.State, 100)
         Catch ex As Exception
-            ' An exception here is only logged; no final status is raised, so listeners keep the
-            ' last state they saw.
+            ' An exception here ends the task as a failure; an abort by Stop, which raises
+            ' Cancelled itself, is only logged.
             Logger.Log.e(ex)
+            If TypeOf ex IsNot Threading.ThreadAbortException Then UpdateStatus(ZenvitorPDFUtils.EnumState.Failure, 100)
         End Try
     End Sub
 
@@ -320,9 +322,11 @@ EXT:
     End Sub
 
     Public Function Query() As Object
-        ' The live dictionary is returned, so the caller sees later updates and can change its
-        ' contents.
-        Return m_status
+        ' A copy is returned, so the worker thread's later updates cannot change it while the
+        ' caller reads it.
+        SyncLock m_status
+            Return New Dictionary(Of String, Object)(m_status)
+        End SyncLock
     End Function
 
 #End Region

@@ -153,7 +153,7 @@ Public Class frmMain
         If m.Msg = WM_NCHITTEST Then
             '  拖动窗体边缘实现窗体大小改变
 
-            Dim vPoint As New Point(m.LParam.ToInt32() And &HFFFF, m.LParam.ToInt32() >> 16)
+            Dim vPoint As New Point((m.LParam.ToInt32() << 16) >> 16, m.LParam.ToInt32() >> 16)
             vPoint = Me.PointToClient(vPoint)
 
             Dim vCaption As Boolean = vPoint.Y < Me.ClientRectangle.Y + 4
@@ -220,26 +220,34 @@ Public Class frmMain
                             End Sub)
                     End If
                 Case "close-window"
-                    Me.Close()
+                    Me.Invoke(Sub() Me.Close())
                 Case "maximize-window"
-                    Me.WindowState = FormWindowState.Maximized
-                    responseData = New With {.status = Me.WindowState, .value = Me.WindowState.ToString()}
+                    Me.Invoke(Sub()
+                                  Me.WindowState = FormWindowState.Maximized
+                                  responseData = New With {.status = Me.WindowState, .value = Me.WindowState.ToString()}
+                              End Sub)
                 Case "normalize-window"
-                    Me.WindowState = FormWindowState.Normal
-                    responseData = New With {.status = Me.WindowState, .value = Me.WindowState.ToString()}
+                    Me.Invoke(Sub()
+                                  Me.WindowState = FormWindowState.Normal
+                                  responseData = New With {.status = Me.WindowState, .value = Me.WindowState.ToString()}
+                              End Sub)
                 Case "minimize-window"
-                    Me.WindowState = FormWindowState.Minimized
-                    responseData = New With {.status = Me.WindowState, .value = Me.WindowState.ToString()}
+                    Me.Invoke(Sub()
+                                  Me.WindowState = FormWindowState.Minimized
+                                  responseData = New With {.status = Me.WindowState, .value = Me.WindowState.ToString()}
+                              End Sub)
                 Case "border-window"
-                    m_browser.SuspendLayout()
-                    If (Zenvitor.CommUtilities.Utils.GetJsonValueFromKey(data, "border", "")) = 1 Then
-                        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.Sizable
-                        Me.Icon = My.Resources.icon
-                    Else
-                        Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
-                    End If
-                    m_browser.Size = Me.ClientSize
-                    m_browser.ResumeLayout()
+                    Me.Invoke(Sub()
+                                  m_browser.SuspendLayout()
+                                  If (Zenvitor.CommUtilities.Utils.GetJsonValueFromKey(data, "border", "")) = 1 Then
+                                      Me.FormBorderStyle = Windows.Forms.FormBorderStyle.Sizable
+                                      Me.Icon = My.Resources.icon
+                                  Else
+                                      Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
+                                  End If
+                                  m_browser.Size = Me.ClientSize
+                                  m_browser.ResumeLayout()
+                              End Sub)
                 Case "open-url"
                     Dim url = Zenvitor.CommUtilities.Utils.GetJsonValueFromKey(data, "url", "")
                     If String.IsNullOrEmpty(url) Then

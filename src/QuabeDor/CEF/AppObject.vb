@@ -14,16 +14,7 @@ Public Class AppObject
     End Sub
 
     Public Function Request(json As String) As String
-        Dim reply As Object = m_callback(Me, json)
-        ' A running task's worker thread may change the reply (its live status dictionary) while it
-        ' is written; the writer then throws, and the reply is written again.
-        For attempt As Integer = 1 To 100
-            Try
-                Return JsonConvert.SerializeObject(reply)
-            Catch ex As InvalidOperationException When attempt < 100
-            End Try
-        Next
-        Return Nothing
+        Return JsonConvert.SerializeObject(m_callback(Me, json))
     End Function
 End Class
 End Namespace
