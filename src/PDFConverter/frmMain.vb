@@ -515,7 +515,7 @@ Public Class frmMain
 
     Private Sub AddItems(ByVal sender As frmProcessing, ByVal files As String())
         Try
-            Dim asynopen As New List(Of ucConvertItem)
+            Dim new_items As New List(Of ucConvertItem)
 
             Dim i As Integer = 1
             For Each f As String In files
@@ -538,7 +538,7 @@ Public Class frmMain
                 Dim item = New ucConvertItem(info, GetCurrentPanelContainer)
                 AddHandler item.OnAddFiles, AddressOf OpenFiles
 
-                asynopen.Add(item)
+                new_items.Add(item)
                 i += 1
             Next
 
@@ -547,7 +547,7 @@ Public Class frmMain
             Invoke(Sub()
                        With GetCurrentPanelContainer()
                            .SuspendLayout()
-                           GetCurrentPanelContainer.Controls.AddRange(asynopen.ToArray)
+                           GetCurrentPanelContainer.Controls.AddRange(new_items.ToArray)
                            .ResumeLayout()
                        End With
                    End Sub)
@@ -572,7 +572,7 @@ Public Class frmMain
                            frm_password.FileName = info.InputFile.FileName
                            frm_password.ParentContainer = Me
 
-                           While 1 = 1
+                           While True
                                If frm_password.ShowDialog = Windows.Forms.DialogResult.OK Then
                                    pass_info.Password = frm_password.Password
                                    pass_info.Cancelled = False
@@ -580,12 +580,12 @@ Public Class frmMain
                                    ' The file is read again with the entered password. If it still
                                    ' reports protected, the password was wrong and the dialog is
                                    ' shown again.
-                                   Dim file_info__ As FileInfo = FileInfo.GetInfo(info.InputFile.FileName, pass_info.Password)
-                                   If file_info__.PasswordProtectd Then
+                                   Dim file_info As FileInfo = FileInfo.GetInfo(info.InputFile.FileName, pass_info.Password)
+                                   If file_info.PasswordProtectd Then
                                        Continue While
                                    End If
 
-                                   pass_info.FileInfo = file_info__
+                                   pass_info.FileInfo = file_info
                                Else
                                    pass_info.Cancelled = True
                                End If
@@ -604,7 +604,6 @@ Public Class frmMain
     ''' </summary>
     Private Sub StartConvert()
         Try
-            Dim files As String = String.Empty
             If Config.IsProVersion AndAlso Passport.Passport.Instance.IsExpired Then
                 Dim _limits As New List(Of String)
                 Dim _benefits As New List(Of String)
@@ -647,25 +646,25 @@ Public Class frmMain
                 limited_pages = 5
             End If
             If m_convert_type = enumConvertType.MergePDF Then
-                Dim files_ As New List(Of InputFileInfo)
+                Dim input_files As New List(Of InputFileInfo)
                 For Each it In items
-                    files_.Add(it.FileInfo.InputFile)
+                    input_files.Add(it.FileInfo.InputFile)
                 Next
 
                 Dim options As New MergePDF.Options()
-                options.InputFiles = files_.ToArray()
+                options.InputFiles = input_files.ToArray()
                 options.OutputDir = txtOutput.Text()
                 options.PageRange = files
                 options.LimitedPagesCount = limited_pages
 
-                sender.Description = String.Format("{0}", Lang.Get("Converting", False, False))
+                sender.Description = Lang.Get("Converting", False, False)
                 Dim result = MergePDF.Instance.Convert(options, Nothing)
                 If result.State = EnumState.Success Then
                     For Each it In items
                         it.Status = enumConvertedStatus.Success
                     Next
                     ' A successful merge counts every input file as a success.
-                    success_count = files_.Count()
+                    success_count = input_files.Count()
                 Else
                     For Each it In items
                         it.Status = enumConvertedStatus.Failed
@@ -686,7 +685,7 @@ Public Class frmMain
                         sender.Description = String.Format("{0}: {1}/{2}, {3}", Lang.Get("Converting", False, False), converted_count,
                                                           items.Count, it.FileName)
 
-                        Dim convert_result As New ZenvitorPDFUtils.Processors.ProcessResult()
+                        Dim convert_result As New ProcessResult()
                         ' The output format is taken from the combo's display text, so the format
                         ' names and GetOutputFormatExtension must agree.
                         Dim extension As String = Config.GetOutputFormatExtension(cmbOutputFormat.Text)
@@ -709,14 +708,14 @@ Public Class frmMain
 
                                             convert_result = WordToPdf.Instance.Convert(options, AddressOf it.OnProgress)
                                         Case EnumFileType.PPT
-                                            Dim options As New ZenvitorPDFUtils.Processors.PPTToPDF.Options
+                                            Dim options As New PPTToPDF.Options
                                             options.InputFiles = New InputFileInfo() {it.FileInfo.InputFile}
                                             options.OutputDir = txtOutput.Text()
                                             options.PageRange = files
 
                                             convert_result = PPTToPDF.Instance.Convert(options, AddressOf it.OnProgress)
                                         Case EnumFileType.Excel
-                                            Dim options As New ZenvitorPDFUtils.Processors.ExcelToPDF.Options
+                                            Dim options As New ExcelToPDF.Options
                                             options.InputFiles = New InputFileInfo() {it.FileInfo.InputFile}
                                             options.OutputDir = txtOutput.Text()
                                             options.PageRange = files
