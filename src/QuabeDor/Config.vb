@@ -162,11 +162,7 @@ Public Class Config
             RaiseEvent OnLanguageChanged(value)
         End If
 
-        If r = 0 Then
-            Return False
-        Else
-            Return True
-        End If
+        Return r <> 0
     End Function
 
     ''' <summary>

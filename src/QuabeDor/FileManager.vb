@@ -119,8 +119,7 @@ Public Class FileManager
     End Sub
 
     Private Shared Function GetLastModified(modifiedDate As DateTime) As String
-        Dim lastModified As String = modifiedDate.ToString("yyyyMMddHHmmss")
-        Return lastModified
+        Return modifiedDate.ToString("yyyyMMddHHmmss")
     End Function
 
     Public Shared Sub Add(file As String, addedBy As enumAddedBy)
@@ -140,13 +139,13 @@ Public Class FileManager
                     }
             Add(newItem)
             '重新获取一下此文件的信息,用于对比密码是否正确
-            GetFileExtralInfo(newItem, String.Empty)
+            GetFileExtraInfo(newItem, String.Empty)
         Catch ex As Exception
             Logger.Log.e(ex)
         End Try
     End Sub
 
-    Private Shared Sub GetFileExtralInfo(ByRef info As FileInfo, password As String)
+    Private Shared Sub GetFileExtraInfo(ByRef info As FileInfo, password As String)
         ' A password passed while a read is running is not applied; the call has to be made again.
         If info.IsChecking Then Return
 
@@ -161,8 +160,7 @@ Public Class FileManager
             AddHandler worker.DoWork, Sub(ss, ee)
                                           '开始检测 password IO.FileInfo 异步
                                           Dim target As FileInfo = CType(ee.Argument, FileInfo)
-                                          Dim i As ZenvitorPDFUtils.Processors.FileInfo = Processors.FileInfo.GetInfo(target.FullName, target.Password)
-                                          target.ExtraInfo = i
+                                          target.ExtraInfo = Processors.FileInfo.GetInfo(target.FullName, target.Password)
                                           '标识文件信息正在获取中 结束
                                           target.IsChecking = False
                                       End Sub
@@ -200,14 +198,14 @@ Public Class FileManager
         Dim info As FileInfo = Nothing
         Try
             '275a0de4-001439808171002-1465561895PDF-1_4.pdf-C87F8E4A366C4D704D5A2D07EE4C7C05
-            Dim fileElemments As String() = id.Split("-")
+            Dim fileElements As String() = id.Split("-")
             ' Any id that does not split into exactly four parts on "-" returns Nothing.
-            If fileElemments.Count = 4 Then
+            If fileElements.Count = 4 Then
                 '1.to_sid
-                Int32.Parse(fileElemments(0))
-                Dim minDate As Long = Long.Parse(fileElemments(1))
-                Dim maxDate As Long = Long.Parse(fileElemments(2))
-                Dim hash As String = fileElemments(3)
+                Int32.Parse(fileElements(0))
+                Dim minDate As Long = Long.Parse(fileElements(1))
+                Dim maxDate As Long = Long.Parse(fileElements(2))
+                Dim hash As String = fileElements(3)
                 If m_dict.ContainsKey(hash) Then
                     Dim lst As List(Of FileInfo) = m_dict(hash)
                     ' A single entry is returned without checking the time window.
@@ -235,7 +233,7 @@ Public Class FileManager
         ' still be Nothing.
         If info IsNot Nothing AndAlso Not String.IsNullOrEmpty(password) Then
             '再检测一遍文件信息中是否有Password的信息 获取新的 带密码信息的文件信息(info)
-            GetFileExtralInfo(info, password)
+            GetFileExtraInfo(info, password)
         End If
         Return info
     End Function

@@ -79,7 +79,7 @@ Public Class TaskManager
         ' Debug entries stay in this list and are not part of the status dictionary.
         m_debugs.Add(e)
     End Sub
-    Private Sub dd(e As Object)
+    Private Sub AddDebug(e As Object)
         OnDebug(Me, e)
     End Sub
     Private Function CheckInputFiles(ByVal Inputs As FileMetaInfo()) As List(Of FileMetaInfo)
@@ -87,8 +87,8 @@ Public Class TaskManager
         Dim files As New List(Of FileMetaInfo)
         For Each file In Inputs
             Try
-                ' Files whose type is reported as 0 skip the state check and are added unchanged.
-                If FileInfo.GetFileType(file.FileName) <> 0 Then
+                ' Files of an Unknown type skip the state check and are added unchanged.
+                If FileInfo.GetFileType(file.FileName) <> EnumFileType.Unknown Then
                     file.State = FileInfo.CheckFileState(file.FileName, file.Password, file.Exception)
                 End If
             Catch ex As Exception
@@ -119,7 +119,7 @@ Public Class TaskManager
         Else
             Settings.AppActivated = True
         End If
-        dd(String.Format("AppActivated: {0}, AppLanguageCode: {1}", Settings.AppActivated, Settings.AppLanguageCode))
+        AddDebug(String.Format("AppActivated: {0}, AppLanguageCode: {1}", Settings.AppActivated, Settings.AppLanguageCode))
         Try
             ' Any output folder given in the task is replaced by Config.OutputFolder.
             Args.OutputDir = Config.OutputFolder

@@ -276,14 +276,12 @@ Public Class frmMain
                     responseData = mgr.Query()
                 Case "query-download"
                     Dim mgr = DownloadManager.GetTask(Zenvitor.CommUtilities.Utils.GetJsonValueFromKey(data, "task_id", ""))
-                    If mgr Is Nothing Then
-                    Else
+                    If mgr IsNot Nothing Then
                         responseData = mgr.Query()
                     End If
                 Case "stop-download"
                     Dim mgr = DownloadManager.GetTask(Zenvitor.CommUtilities.Utils.GetJsonValueFromKey(data, "task_id", ""))
-                    If mgr Is Nothing Then
-                    Else
+                    If mgr IsNot Nothing Then
                         mgr.Stop()
                         responseData = mgr.Query()
                     End If
@@ -295,14 +293,12 @@ Public Class frmMain
                     responseData = mgr.Query()
                 Case "query-task"
                     Dim mgr = TaskManager.GetTask(Zenvitor.CommUtilities.Utils.GetJsonValueFromKey(data, "task_id", ""))
-                    If mgr Is Nothing Then
-                    Else
+                    If mgr IsNot Nothing Then
                         responseData = mgr.Query()
                     End If
                 Case "stop-task"
                     Dim mgr = TaskManager.GetTask(Zenvitor.CommUtilities.Utils.GetJsonValueFromKey(data, "task_id", ""))
-                    If mgr Is Nothing Then
-                    Else
+                    If mgr IsNot Nothing Then
                         mgr.Stop()
                         responseData = mgr.Query()
                     End If
@@ -406,7 +402,6 @@ Public Class frmMain
 
     Public Function DragDropCallback(ByVal dropFiles As IList(Of String)) As Boolean
         Try
-            Dim files = String.Join(", ", dropFiles.ToArray())
             ' Here we only consider files.
             For Each file As String In dropFiles
                 If IO.File.Exists(file) Then
