@@ -43,21 +43,18 @@ Public Class frmMain
             'menu
             AddHandler OpenFilesToolStripMenuItem.Click, AddressOf OpenFiles
             AddHandler ExitToolStripMenuItem.Click, Sub() Me.Close()
-            AddHandler ClearTaskToolStripMenuItem.Click, Sub()
-                                                             ' The explicit call makes sure the count reads zero
-                                                             ' and the drag tip returns after the clear.
-                                                             Dim items = GetConvertItems()
-                                                             GetCurrentPanelContainer().Controls.Clear()
-                                                             items.ForEach(Sub(item) item.Dispose())
-                                                             UpdateItemsCount()
-                                                         End Sub
+            ' The menu and the popup menu clear the tasks alike.
+            Dim clear_task As EventHandler = Sub()
+                                                 ' The explicit call makes sure the count reads zero
+                                                 ' and the drag tip returns after the clear.
+                                                 Dim items = GetConvertItems()
+                                                 GetCurrentPanelContainer().Controls.Clear()
+                                                 items.ForEach(Sub(item) item.Dispose())
+                                                 UpdateItemsCount()
+                                             End Sub
+            AddHandler ClearTaskToolStripMenuItem.Click, clear_task
             AddHandler AddFilesPopupMenuItem.Click, AddressOf OpenFiles
-            AddHandler ClearTaskPopupMenuItem.Click, Sub()
-                                                         Dim items = GetConvertItems()
-                                                         GetCurrentPanelContainer().Controls.Clear()
-                                                         items.ForEach(Sub(item) item.Dispose())
-                                                         UpdateItemsCount()
-                                                     End Sub
+            AddHandler ClearTaskPopupMenuItem.Click, clear_task
             AddHandler AboutToolStripMenuItem.Click, Sub()
                                                          Dim frm_about As New frmAbout(Me)
                                                          frm_about.ShowDialog()
