@@ -89,7 +89,14 @@ Public Class ConverterTests
         Ui.Await(done)
         Assert.Equal(3, Rows().Count)
 
-        done = Ui.Post(Sub() Rows()(0).ContextMenuStrip.Items(0).PerformClick())
+        ' The row's menu, shown as a right-click shows it, stands by the pointer.
+        Dim row = Rows()(0)
+        Dim menu = Ui.Get(Function()
+                              row.ContextMenuStrip.Show(row, New Point(5, 5))
+                              Return row.ContextMenuStrip
+                          End Function)
+        Assert.Equal(Ui.Get(Function() row.PointToScreen(New Point(5, 5))), Ui.Get(Function() menu.Bounds.Location))
+        done = Ui.Post(Sub() menu.Items(0).PerformClick())
         Ui.ChooseFiles(Ui.Sample("protected.pdf"))
         Ui.Dismiss("frmPassword")
         Ui.Await(done)

@@ -56,9 +56,6 @@ Public Class ucConvertItem
         lblStatus.Width = DpiHelper.GetScaledValue(100, DpiHelper.ScaleXY.X)
         Controls.AddRange(New Control() {lblName, lblStatus, progressBar})
 
-        ContextMenuStrip = New ContextMenuStrip()
-        ContextMenuStrip.Items.Add(Lang.Get("AddFiles", False, False) + "...", Nothing,
-                                   Sub(ss, ee) RaiseEvent OnAddFiles(Me, EventArgs.Empty))
         ' A click selects this row alone among the rows of its panel.
         For Each cc As Control In New Control() {Me, lblName, lblStatus}
             AddHandler cc.Click, Sub()
@@ -67,6 +64,17 @@ Public Class ucConvertItem
                                      Next
                                  End Sub
         Next
+    End Sub
+
+    ''' <summary>
+    ''' The row is made off the window's thread, where Mono never paints a menu: it gets its menu here, on the window's thread.
+    ''' </summary>
+    Protected Overrides Sub OnHandleCreated(e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        If ContextMenuStrip IsNot Nothing Then Return
+        ContextMenuStrip = New ContextMenuStrip()
+        ContextMenuStrip.Items.Add(Lang.Get("AddFiles", False, False) + "...", Nothing,
+                                   Sub(ss, ee) RaiseEvent OnAddFiles(Me, EventArgs.Empty))
     End Sub
 
     Public Sub OnProgress(sender As Object, e As ProgressEventArgs)
